@@ -138,7 +138,7 @@ Partial Public Class DataLayout
 
     ''' <summary>Remove an attribute from DataLayout.TableAttributes. </summary>
     ''' <param name="attributeName">The name of the attribute. Should be 'class', not
-    ''' 'name'. Asp.net attribute names, case are sensitive.</param>
+    ''' 'name'. Names and values match ignoring case.</param>
     ''' <param name="attributeValue">The value of the attribute.</param>
     ''' <remarks>If the attribute value and name is found, it remove the attribute.</remarks>
     Public Sub RemoveAttribute(ByVal attributeName As String, ByVal attributeValue As String)
@@ -175,7 +175,7 @@ Partial Public Class DataLayout
                 Dim y As AttributeType = Nothing
 
                 For Each att As AttributeType In arr
-                    If att.Name.ToLowerInvariant = attributeName Then
+                    If att.Name.ToLowerInvariant = attributeName.ToLowerInvariant Then
                         x = True
                         y = att
                         Exit For

@@ -77,7 +77,7 @@ Public Class TablePanelLayout
 
     Public Overrides Function GetPrototype() As DataLayout
         ' The prototype file is looked up under LayoutDefinition, then Prototype.
-        Dim path As String = SharedUtils.GetCombinedPath("LayoutDefinition", "Prototype", "Page Button.xml")
+        Dim path As String = SharedUtils.GetCombinedPath("LayoutDefinition", "Prototype", "Table Panel.xml")
 
         Return DataLayout.GetFromXML(path)
     End Function

@@ -276,9 +276,8 @@ Public Class SPUpdateLib
             End If
 
             For Each d As String In myAppThemes
-                ' Strips the source folder prefix to leave the theme folder name, so
-                ' "...\App_Themes\Blue" gives "Blue".
-                theName = d.Replace(myAppThemesFolder + "\", "")
+                ' The theme folder's own name, so "...\App_Themes\Blue" gives "Blue".
+                theName = Path.GetFileName(d)
 
                 spAppThemeFolderName = Path.Combine(spAppThemesFolder, theName)
 

@@ -53,7 +53,7 @@ Friend Class SPWebConfig
                 Call AddAttribute(attr.Name, xp & "/" & nm, attr.Value)
             Next
             For Each child As XmlNode In nd.ChildNodes
-                Call AddModEntry(child, xp & "/" & nm)
+                If child.NodeType = XmlNodeType.Element Then Call AddModEntry(child, xp & "/" & nm)
             Next
         Else
             ' The first name or key attribute wins. With neither, both stay empty. The

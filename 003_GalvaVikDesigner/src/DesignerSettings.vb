@@ -844,6 +844,7 @@ Public Class DesignerSettings
                         GetBooleanSetting(ConfigurationKey.GenerateStoredProcedures, _GenerateStoredProcedures)
                 _GenerateEntityFramework =
                         GetBooleanSetting(ConfigurationKey.GenerateEntityFramework, _GenerateEntityFramework)
+                _GenerateSearchForCode = GetBooleanSetting(ConfigurationKey.GenerateSearchForCode, _GenerateSearchForCode)
 
                 _LastOpenApplication = GetSetting(ConfigurationKey.LastOpenApplication, Nothing)
 
@@ -870,6 +871,8 @@ Public Class DesignerSettings
                                           _EnableColumnSortShow)
                 _StdPages = GetSetting(ConfigurationKey.StdPages, Nothing)
                 _StoredProcedurePrefix = GetSetting(ConfigurationKey.StoredProcedurePrefix, Nothing)
+                _Theme = GetSetting(ConfigurationKey.Theme, Nothing)
+                _DefaultDeploymentFolder = GetSetting(ConfigurationKey.DefaultDeploymentFolder, _DefaultDeploymentFolder)
                 _TraceEnabled = GetBooleanSetting(ConfigurationKey.TraceEnabled, _TraceEnabled)
                 _TraceGenerations = GetSetting(ConfigurationKey.TraceGenerations, Nothing)
                 _WindowState = GetSetting(ConfigurationKey.WindowState, Nothing)
@@ -977,9 +980,9 @@ Public Class DesignerSettings
                 ' _EditResetFilters is stored under the EditPanelResetFilters key, which
                 ' matches its property name rather than the field name.
                 _EditResetFilters = GetBooleanSetting(ConfigurationKey.EditPanelResetFilters, _EditResetFilters)
-                _EditRecordRowShow = GetBooleanSetting(ConfigurationKey.ShowRecordRowShow, _ShowRecordRowShow)
-                _EditRecordRowEdit = GetBooleanSetting(ConfigurationKey.ShowRecordRowEdit, _ShowRecordRowEdit)
-                _EditRecordRowDelete = GetBooleanSetting(ConfigurationKey.ShowRecordRowDelete, _ShowRecordRowDelete)
+                _EditRecordRowShow = GetBooleanSetting(ConfigurationKey.EditRecordRowShow, _EditRecordRowShow)
+                _EditRecordRowEdit = GetBooleanSetting(ConfigurationKey.EditRecordRowEdit, _EditRecordRowEdit)
+                _EditRecordRowDelete = GetBooleanSetting(ConfigurationKey.EditRecordRowDelete, _EditRecordRowDelete)
 
                 _ShowTablePanelStyle = GetSetting(ConfigurationKey.ShowTablePanelStyle, Nothing)
 
@@ -1039,6 +1042,9 @@ Public Class DesignerSettings
                 _EditTableScrolling = GetBooleanSetting(ConfigurationKey.EditTableScrolling, _EditTableScrolling)
                 _EditTable = GetBooleanSetting(ConfigurationKey.EditTable, _EditTable)
                 _WebReport = GetBooleanSetting(ConfigurationKey.WebReport, _WebReport)
+                _BlankPage = GetBooleanSetting(ConfigurationKey.BlankPage, _BlankPage)
+                _PageWithHeaderAndMenu = GetBooleanSetting(ConfigurationKey.PageWithHeaderAndMenu, _PageWithHeaderAndMenu)
+                _ScrollingContentPage = GetBooleanSetting(ConfigurationKey.ScrollingContentPage, _ScrollingContentPage)
 
                 _ShowTablePanelHeading = GetBooleanSetting(ConfigurationKey.ShowTablePanelHeading, _ShowTablePanelHeading)
                 _ShowTableColumnHeadings = GetBooleanSetting(ConfigurationKey.ShowTableColumnHeadings, _ShowTableColumnHeadings)
@@ -3692,7 +3698,7 @@ Public Class DesignerSettings
             Return _ShowTablePanelHeading
         End Get
         Set(ByVal value As Boolean)
-            _ShowTablePanelHeading = True
+            _ShowTablePanelHeading = value
             UpdateSetting(ConfigurationKey.ShowTablePanelHeading, value.ToString())
         End Set
     End Property
@@ -3722,7 +3728,7 @@ Public Class DesignerSettings
             Return _EditTablePanelHeading
         End Get
         Set(ByVal value As Boolean)
-            _EditTablePanelHeading = True
+            _EditTablePanelHeading = value
             UpdateSetting(ConfigurationKey.EditTablePanelHeading, value.ToString())
         End Set
     End Property

@@ -247,9 +247,8 @@ Public Module SharedUtils
        ''' <param name="encodingString">Option to define the string encoding of the file.</param>
        ''' <remarks>By default, the file is readonly and the XML and CSS should not be read-only.</remarks>
        Public Sub WriteTextFile(ByVal filename As String, ByVal text As String, Optional ByVal append As Boolean = False, Optional ByVal canOverride As Boolean = True, Optional ByVal encodingString As String = "UTF8")
-           ' The folder is everything up to the last backslash, so the filename must contain one.
-           ' Otherwise CreateDirectory is given an empty path.
-           Dim folder As String = Left(filename, InStrRev(filename, "\"))
+           ' The folder is everything up to the last separator, "\" or "/".
+           Dim folder As String = Left(filename, Math.Max(InStrRev(filename, "\"), InStrRev(filename, "/")))
 
            If Not Directory.Exists(folder) Then
                Directory.CreateDirectory(folder)
@@ -267,8 +266,7 @@ Public Module SharedUtils
                    Else
                        ' When overriding is not allowed, a read-only file is left untouched and
                        ' the method returns quietly, without removing the cache entry.
-                       Dim attr As FileAttributes = File.GetAttributes(filename)
-                       If (attr And FileAttributes.ReadOnly) > 0 Then
+                       If File.Exists(filename) AndAlso (File.GetAttributes(filename) And FileAttributes.ReadOnly) > 0 Then
                            Return
                        End If
                    End If
@@ -301,7 +299,7 @@ Public Module SharedUtils
        End Sub
 
 	Public Sub WriteXmlFile(ByVal filename As String, ByVal xmlDoc As XmlDocument)
-		Dim folder As String = Left(filename, InStrRev(filename, "\"))
+		Dim folder As String = Left(filename, Math.Max(InStrRev(filename, "\"), InStrRev(filename, "/")))
 
 		If Not Directory.Exists(folder) Then
 			Directory.CreateDirectory(folder)
@@ -335,7 +333,7 @@ Public Module SharedUtils
 	End Function
 
 	Public Sub WriteXmlFile(ByVal filename As String, ByVal xmlDoc As XmlDocument, ByVal enc As System.Text.Encoding)
-		Dim folder As String = Left(filename, InStrRev(filename, "\"))
+		Dim folder As String = Left(filename, Math.Max(InStrRev(filename, "\"), InStrRev(filename, "/")))
 
 		If Not Directory.Exists(folder) Then
 			Directory.CreateDirectory(folder)

@@ -1231,8 +1231,8 @@ Public Class ComponentDefinition
 
     If panelControlName = "" Then Return CType(fieldList.ToArray(GetType(ComponentAttributeGroup)), ComponentAttributeGroup())
     For Each attrGroup In subComponentAttributeGroups.Values
-      If (attrGroup.GetAttribute("Type") = "FieldSort" OrElse _
-          attrGroup.GetAttribute("Type") = "Literal" AndAlso _
+      If ((attrGroup.GetAttribute("Type") = "FieldSort" OrElse _
+          attrGroup.GetAttribute("Type") = "Literal") AndAlso _
           attrGroup.GetAttribute("InsideControl") = panelControlName) Then
         fieldList.Add(attrGroup)
       End If
