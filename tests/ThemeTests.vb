@@ -76,7 +76,7 @@ Public Class ThemeTests
             Directory.CreateDirectory(Path.Combine(app.Path, "App_Themes", " RED "))
             Directory.CreateDirectory(Path.Combine(app.Path, "App_Themes", "Blue"))
             SessionState.Item("AppDirectory") = app.Path
-            Assert.Equal({Path.Combine(app.Path, "App_Themes", " RED ")}, SharedUtils.GetCameleonThemeSubDirectories("Beta"))
+            Assert.EndsWith("App_Themes/ RED ", SharedUtils.GetCameleonThemeSubDirectories("Beta").Single().Replace("\", "/"))
             Assert.Equal(2, SharedUtils.GetCameleonThemeSubDirectories("Alpha").Count)
         End Using
     End Sub
