@@ -570,16 +570,16 @@ Public Class ComponentDefinition
   ''' Returns every control reachable from ctrlName in the dependOn map, depth first, with each
   ''' direct dependent before its own dependents. Returns an empty list when the map is Nothing or
   ''' has no entry for ctrlName. An entry naming ctrlName itself is skipped. Example: A→[B] and
-  ''' B→[C] give [B, C] for A.
+  ''' B→[C] give [B, C] for A. Each control is listed once, so a cycle such as A→[B], B→[A] ends.
   ''' </summary>
-  Public Function RecursivelyFindDependentControls(ByVal ctrlName As String, ByVal dependOn As Dictionary(Of String, List(Of String))) As List(Of String)
-    Dim returnList As New List(Of String)
+  Public Function RecursivelyFindDependentControls(ByVal ctrlName As String, ByVal dependOn As Dictionary(Of String, List(Of String)), Optional ByVal returnList As List(Of String) = Nothing) As List(Of String)
+    If returnList Is Nothing Then returnList = New List(Of String)
     If dependOn Is Nothing OrElse Not dependOn.ContainsKey(ctrlName) Then Return returnList
 
     For Each dependentCtrl As String In dependOn.Item(ctrlName)
-      If dependentCtrl <> ctrlName Then  'there could be three admned controls that are dependent on each other.'
-        If Not returnList.Contains(dependentCtrl) Then returnList.Add(dependentCtrl)
-        returnList.AddRange(RecursivelyFindDependentControls(dependentCtrl, dependOn))
+      If dependentCtrl <> ctrlName AndAlso Not returnList.Contains(dependentCtrl) Then  'there could be three admned controls that are dependent on each other.'
+        returnList.Add(dependentCtrl)
+        RecursivelyFindDependentControls(dependentCtrl, dependOn, returnList)
       End If
     Next
 
@@ -964,18 +964,20 @@ Public Class ComponentDefinition
   ''' </summary>
   Private Shared _CdfSchema As XmlSchema = Nothing
   Private Function validateCdf(ByVal xmlReader As XmlTextReader) As String
-    Dim validatorReader As XmlValidatingReader
+    Dim validatorReader As XmlReader
     Dim xvrName As String
     xmlReader.XmlResolver = Nothing
-    validatorReader = New XmlValidatingReader(xmlReader)
-    validatorReader.ValidationType = ValidationType.Schema
+    ' The schema is given through the settings: an XmlValidatingReader over a reader without a
+    ' resolver never loads the schema of the document's namespace, and so validates nothing.
+    Dim validatorSettings As New XmlReaderSettings()
+    validatorSettings.ValidationType = ValidationType.Schema
     If IsNothing(_CdfSchema) Then
-      validatorReader.Schemas.Add("http://www.galvavik.com/designer", _
+      _CdfSchema = validatorSettings.Schemas.Add("http://www.galvavik.com/designer", _
         SharedUtils.GetDesignerPath("XML", "CdfSchema.xsd"))
-      _CdfSchema = validatorReader.Schemas.Item("http://www.galvavik.com/designer")
     Else
-      validatorReader.Schemas.Add(_CdfSchema)
+      validatorSettings.Schemas.Add(_CdfSchema)
     End If
+    validatorReader = XmlReader.Create(xmlReader, validatorSettings)
     Try
       ' Reading to the end is what drives validation. The first schema error throws here, and only
       ' its message is kept in the InvalidOperationException.
