@@ -4,11 +4,7 @@
 Namespace Microsoft.Practices.EnterpriseLibrary.Caching
 
     Public Enum CacheItemPriority
-        None
-        Low
-        Normal
         High
-        NotRemovable
     End Enum
 
     ''' <summary>Decides whether a cached item is still valid.</summary>

@@ -83,10 +83,6 @@ Namespace Microsoft.SharePoint.Administration
 
     Public Enum SPUrlZone
         [Default]
-        Intranet
-        Internet
-        Custom
-        Extranet
     End Enum
 
     Public Class SPIisSettings
