@@ -74,19 +74,25 @@ Public NotInheritable Class ComponentDefinitionRoutines
         where.Position = CStr(clause("Position"))
         where.TableAlias = CStr(clause("TableAlias"))
         where.Field = CStr(clause("Field"))
-        If clause("Operator") IsNot Nothing Then where.Operator = CType([Enum].Parse(GetType(QueryOperatorType), clause("Operator").ToString()), QueryOperatorType)
+        where.Operator = ParseOrKeep(clause("Operator"), where.Operator)
         where.Operand = New OperandType
-        If clause("Operand.Type") IsNot Nothing Then where.Operand.Type = CType([Enum].Parse(GetType(OperandValueType), clause("Operand.Type").ToString()), OperandValueType)
+        where.Operand.Type = ParseOrKeep(clause("Operand.Type"), where.Operand.Type)
         where.Operand.Value = CStr(clause("Operand.Value"))
         where.ForeignKey = CStr(clause("ForeignKey"))
-        If clause("CompareDFKA") IsNot Nothing Then where.CompareDFKA = CType([Enum].Parse(GetType(CompareDFKAType), clause("CompareDFKA").ToString()), CompareDFKAType)
-        If clause("IgnoreBlankString") IsNot Nothing Then where.IgnoreBlankString = CType([Enum].Parse(GetType(IgnoreBlankStringType), clause("IgnoreBlankString").ToString()), IgnoreBlankStringType)
+        where.CompareDFKA = ParseOrKeep(clause("CompareDFKA"), where.CompareDFKA)
+        where.IgnoreBlankString = ParseOrKeep(clause("IgnoreBlankString"), where.IgnoreBlankString)
         whereClauses.Add(where)
       Next
       contained.WhereClauses = whereClauses.ToArray()
     End If
 
     Return contained
+  End Function
+
+  ''' <summary>The enum member named by value, or current when value is Nothing.</summary>
+  Private Shared Function ParseOrKeep(Of T)(ByVal value As Object, ByVal current As T) As T
+    If value Is Nothing Then Return current
+    Return CType([Enum].Parse(GetType(T), value.ToString()), T)
   End Function
 
   ''' <summary>Rebuilds the compositor; its parent is left for the caller to set.</summary>
