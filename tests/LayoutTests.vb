@@ -193,6 +193,11 @@ Public Class LayoutTests
         Assert.Equal(2, manager.GetDefaultSelectedColumnIndex())
         Assert.Equal(0, New TableGridRegularLayout(New DataLayout()).GetDefaultSelectedColumnIndex())
         Assert.Equal(0, New PanelLayout(grid).GetDefaultSelectedColumnIndex())
+        ' A cell with no value is passed over: spans 2 then 1, the record in the second cell, index 2.
+        Dim noValue As ColumnControl = LayoutDefinition.CreateCell(Nothing)
+        noValue.AddAttribute("colspan", "2")
+        Dim repeater As New DataLayout("r", LayoutType.TableGridRegular) With {.Row = {New RowControl With {.Cell = {noValue, LayoutDefinition.CreateCell("GEN:Record")}}}}
+        Assert.Equal(2, repeater.LayoutManager(False, False, False).GetDefaultSelectedColumnIndex())
     End Sub
 
     Private Shared Function CellClass(ByVal manager As BaseLayout, ByVal column As Integer, ByVal rowType As RowSectionType) As String

@@ -162,8 +162,8 @@ Public MustInherit Class TableGridLayout
                                (StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:FIELDVALUE") _
                                OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:FIELDLABEL") _
                                OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:TABLE") _
-                               OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:RECORD"))) _
-                               OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:PANEL") Then
+                               OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:RECORD") _
+                               OrElse StringUtils.InvariantUCase(row.Cell(j).Value).Contains("GEN:PANEL"))) Then
 
                                If currentSelColIndex - 1 < selColIndex Then
                                    selColIndex = currentSelColIndex - 1
