@@ -73,6 +73,16 @@ Public Class OptionGroupTests
         paging.displayorder = "9"
         OptionGroup.MoveOptionGroup(Nothing, target, paging)
         Assert.Equal("9", target.optiongroup.Single().displayorder)
+
+        ' A group read without options or sub-groups takes the moved child as its only one.
+        Dim bare As OptionGroup = OptionGroup.GetFromString("<OptionGroup name=""Bare"" />")
+        OptionGroup.MoveOptionGroup(target, bare, paging)
+        Assert.Empty(target.optiongroup)
+        Assert.Equal("9", bare.optiongroup.Single().displayorder)
+        [Option].MoveOption(target, bare, title)
+        Assert.Equal({"Other", "Theme"}, target.[option].Select(Function(o) o.name).ToArray())
+        [Option].MoveOption(OptionGroup.GetFromString("<OptionGroup />"), bare, title)
+        Assert.Equal("Orders", bare.[option].Single().value)
     End Sub
 
 End Class

@@ -177,13 +177,13 @@ Public Class OptionGroup
             Next
             fromParentOptionGroup.optiongroup = arrGroupsList.ToArray
         End If
-        If toParentOptionGroup IsNot Nothing AndAlso toParentOptionGroup.optiongroup IsNot Nothing Then
+        If toParentOptionGroup IsNot Nothing Then
             arrGroupsList = New Generic.List(Of OptionGroup)
             Dim optFound As Boolean = False
             ' A same-named group in the destination is replaced in place by a clone, which keeps
             ' its position. For example, moving b into [a, b, c] gives [a, b', c], and moving d
             ' gives [a, b, c, d'].
-            For Each grp As OptionGroup In toParentOptionGroup.optiongroup
+            For Each grp As OptionGroup In If(toParentOptionGroup.optiongroup, New OptionGroup() {})
                 If grp.name = optionGroupToMove.name Then
                     ' A clone is stored, never optionGroupToMove itself, so later edits to the
                     ' caller's instance do not reach the destination.
@@ -377,14 +377,14 @@ Public Class [Option]
     End Function
 
     ''' <summary>
-    ''' Same name-based move as MoveOptionGroup. The option arrays of any parent passed in must not
-    ''' be Nothing, because For Each over a null array throws.
+    ''' Same name-based move as MoveOptionGroup. A parent whose option array is Nothing has no
+    ''' options.
     ''' </summary>
     Public Shared Sub MoveOption(ByVal fromParentOptionGroup As OptionGroup, ByVal toParentOptionGroup As OptionGroup, ByVal optToMove As [Option])
         Dim OptList As New Generic.List(Of [Option])
         ' Removal runs first so that moving within one parent puts the option at the end instead
         ' of deleting the new clone.
-        If fromParentOptionGroup IsNot Nothing Then
+        If fromParentOptionGroup IsNot Nothing AndAlso fromParentOptionGroup.[option] IsNot Nothing Then
             For Each opt As [Option] In fromParentOptionGroup.[option]
                 If opt.name <> optToMove.name Then
                     OptList.Add(opt)
@@ -397,7 +397,7 @@ Public Class [Option]
             Dim optFound As Boolean = False
             ' A same-named option in the destination is replaced in place; otherwise the clone is
             ' appended at the end.
-            For Each opt As [Option] In toParentOptionGroup.[option]
+            For Each opt As [Option] In If(toParentOptionGroup.[option], New [Option]() {})
                 If opt.name = optToMove.name Then
                     OptList.Add(optToMove.Clone)
                     optFound = True
