@@ -99,6 +99,12 @@ Public Class ComponentDefinitionTests
             copy.RemoveCompositor("Discount")
             Assert.True(fromPath.IsCompositorExisting("Discount"))
             Assert.Equal(10, fromPath.GetCompDefFromXMLStr(copy.ToStrXml()).GetCompositors().Length)
+
+            ' A where clause read without an operand is written back without one.
+            Dim noOperand As String = Text.RegularExpressions.Regex.Replace(expected, "\s*<Operand>.*?</Operand>", "", Text.RegularExpressions.RegexOptions.Singleline)
+            Dim withoutOperand As New ComponentDefinition()
+            withoutOperand.FromStrXml(noOperand)
+            Assert.Equal(noOperand, withoutOperand.ToStrXml())
         End Using
     End Sub
 

@@ -75,9 +75,11 @@ Public NotInheritable Class ComponentDefinitionRoutines
         where.TableAlias = CStr(clause("TableAlias"))
         where.Field = CStr(clause("Field"))
         where.Operator = ParseOrKeep(clause("Operator"), where.Operator)
-        where.Operand = New OperandType
-        where.Operand.Type = ParseOrKeep(clause("Operand.Type"), where.Operand.Type)
-        where.Operand.Value = CStr(clause("Operand.Value"))
+        If clause.ContainsKey("Operand.Type") OrElse clause.ContainsKey("Operand.Value") Then
+          where.Operand = New OperandType
+          where.Operand.Type = ParseOrKeep(clause("Operand.Type"), where.Operand.Type)
+          where.Operand.Value = CStr(clause("Operand.Value"))
+        End If
         where.ForeignKey = CStr(clause("ForeignKey"))
         where.CompareDFKA = ParseOrKeep(clause("CompareDFKA"), where.CompareDFKA)
         where.IgnoreBlankString = ParseOrKeep(clause("IgnoreBlankString"), where.IgnoreBlankString)
