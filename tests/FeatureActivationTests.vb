@@ -7,7 +7,7 @@ Public Class FeatureActivationTests
 
     Private Const MenuConfig As String =
         "<configuration>" &
-        "<system.web><siteMap defaultProvider=""Menu""><!-- menu providers --><providers><add name=""Menu"" type=""MenuProvider"" /></providers></siteMap></system.web>" &
+        "<system.web><siteMap defaultProvider=""Menu""><!-- menu providers --><providers><add name=""Menu"" type=""MenuProvider"" /></providers></siteMap><customErrors mode=""Off"" /></system.web>" &
         "<appSettings><add key=""Theme"" value=""Blue"" /></appSettings>" &
         "</configuration>"
 
@@ -51,6 +51,7 @@ Public Class FeatureActivationTests
                 "EnsureSection configuration/system.web/siteMap providers",
                 "EnsureSection configuration appSettings",
                 "EnsureChildNode configuration/system.web/siteMap/providers add[@name='Menu']",
+                "EnsureChildNode configuration/system.web customErrors",
                 "EnsureChildNode configuration/appSettings add[@key='Theme']",
                 "EnsureChildNode configuration/system.web/httpModules add [@name='Session']",
                 "EnsureChildNode configuration/system.web/httpModules add [@name='ScriptModule']",
@@ -59,7 +60,7 @@ Public Class FeatureActivationTests
                 "EnsureAttribute configuration/system.web/trust level"}, mods)
             Assert.All(webApp.WebConfigModifications, Sub(m) Assert.Equal("Shop", m.Owner))
             Assert.Equal("WSS_Medium", webApp.WebConfigModifications.Last().Value)
-            Assert.Equal("<add key=""Theme"" value=""Blue"" />", webApp.WebConfigModifications(6).Value)
+            Assert.Equal("<add key=""Theme"" value=""Blue"" />", webApp.WebConfigModifications(7).Value)
             Assert.Equal(1, webApp.UpdateCount)
             Assert.Equal(applied + 1, SPWebService.ContentService.ApplyCount)
 
@@ -79,7 +80,7 @@ Public Class FeatureActivationTests
                 Dim parents() As Object = {New SPWeb(New SPSite(webApp.Url.ToString(), webApp)), New SPSite(webApp.Url.ToString() & "sites/shop", Nothing),
                                            New SPSiteCollection(webApp), SPWebService.ContentService}
                 Activate(parents(kind))
-                Assert.Equal(12, webApp.WebConfigModifications.Count)
+                Assert.Equal(13, webApp.WebConfigModifications.Count)
                 Directory.Delete(Path.Combine(folder.Path, "site"), True)
             Next
 
@@ -94,16 +95,51 @@ Public Class FeatureActivationTests
     <Fact>
     Public Sub AFailedStepIsLoggedAndThrown()
         Using folder As New TestFolder
-            Dim webApp As SPWebApplication = MakeSite(folder, False)
+            ' A site without App_Themes has no themes to copy, which is no failure.
+            Activate(MakeSite(folder, False))
+            Directory.Delete(Path.Combine(folder.Path, "site"), True)
+
+            ' A file where the site's App_Themes folder belongs makes the theme step fail.
+            Dim webApp As SPWebApplication = MakeSite(folder)
+            Directory.Delete(Path.Combine(folder.Path, "site", "App_Themes"), True)
+            folder.Write(Path.Combine("site", "App_Themes"), "not a folder")
             Dim thrown As Exception = Assert.Throws(Of Exception)(Sub() Activate(webApp))
             Try
                 Assert.EndsWith("Please see the log file at " & SPUpdateLib.DebugLogFile, thrown.Message)
                 Assert.Contains("copy .theme files failed:  appName=Shop", File.ReadAllText(SPUpdateLib.DebugLogFile))
-                Assert.Equal(12, webApp.WebConfigModifications.Count)
+                Assert.Equal(13, webApp.WebConfigModifications.Count)
                 Assert.True(File.Exists(Path.Combine(folder.Path, "site", "App_GlobalResources", "Strings.resx")))
             Finally
                 File.Delete(SPUpdateLib.DebugLogFile)
             End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveTakesBackTheEntriesAndTheHandlerThatAddRegistered()
+        Dim webApp As New SPWebApplication(New Uri("http://remove-" & Guid.NewGuid().ToString("N") & ".test"), Path.GetTempPath())
+        SPWebService.ContentService.Add(webApp)
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml(MenuConfig)
+        Dim config As New SPWebConfig(doc)
+        config.AddOrRemoveAjaxHandlerToWebConfig(webApp, False)
+        config.Add(webApp)
+
+        config.AddOrRemoveAjaxHandlerToWebConfig(webApp, True)
+        config.Remove(webApp)
+        ' Sections stay registered; every child node and attribute is gone, and the removal is stored.
+        Assert.Equal({"system.web", "siteMap", "providers", "appSettings"}, webApp.WebConfigModifications.Select(Function(m) m.Name).ToArray())
+        Assert.Equal(2, webApp.UpdateCount)
+    End Sub
+
+    <Fact>
+    Public Sub AnAssemblyReferenceIsAddedOnlyOnce()
+        Using folder As New TestFolder
+            Dim settings As New WebConfigSettings(New FileInfo(folder.Write("web.config", "<configuration><system.web><compilation /></system.web></configuration>")))
+            For i As Integer = 1 To 2
+                Assert.True(settings.AddAssemblyReference("<add assembly=""Lightbox, Version=1.0.0.0"" />", "Lightbox"))
+            Next
+            Assert.Equal(1, settings.XMLDoc.SelectNodes("//assemblies/add").Count)
         End Using
     End Sub
 

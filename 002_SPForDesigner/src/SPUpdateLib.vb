@@ -262,8 +262,8 @@ Public Class SPUpdateLib
         ' COPY THEME FILES
         Try
             Dim myAppThemesFolder As String = Path.Combine(resourceFolder, "App_Themes")
-            ' If App_Themes is missing here, GetDirectories raises. The exception is logged and
-            ' marks the install failed.
+            ' Like the steps above, an application without App_Themes has nothing to copy here.
+            If Not Directory.Exists(myAppThemesFolder) Then Exit Try
             Dim myAppThemes As String() = Directory.GetDirectories(myAppThemesFolder)
 
             Dim theName As String

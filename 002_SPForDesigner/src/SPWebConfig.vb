@@ -14,9 +14,9 @@ Imports Microsoft.SharePoint.Administration
 Friend Class SPWebConfig
 
     ''' <summary>
-    ''' One queued change. Name is the modification name (a node name or an add[@...] selector),
-    ''' XPath is the parent path, and Value is the section name, the leaf's outer XML, or the
-    ''' attribute value.
+    ''' One queued change. Name is the modification name (a node name or a selector such as
+    ''' add[@name='x']), XPath is the parent path, and Value is the section name, the leaf's outer
+    ''' XML, or the attribute value.
     ''' </summary>
     Private Structure ModificationEntry
         Dim Name As String
@@ -56,8 +56,8 @@ Friend Class SPWebConfig
                 If child.NodeType = XmlNodeType.Element Then Call AddModEntry(child, xp & "/" & nm)
             Next
         Else
-            ' The first name or key attribute wins. With neither, both stay empty. The
-            ' selector always names an add element, whatever the leaf is called.
+            ' The first name or key attribute wins. The selector names the leaf's own element,
+            ' with the key only when it has one.
             Dim keyNm As String = ""
             Dim keyVal As String = ""
             For Each attr As XmlAttribute In nd.Attributes
@@ -68,7 +68,7 @@ Friend Class SPWebConfig
                         Exit For
                 End Select
             Next
-            Call AddChildNode("add[@" & keyNm & "='" & keyVal & "']", xp, nd.OuterXml)
+            Call AddChildNode(nm & If(keyNm = "", "", "[@" & keyNm & "='" & keyVal & "']"), xp, nd.OuterXml)
         End If
     End Sub
 
@@ -115,20 +115,34 @@ Friend Class SPWebConfig
 
     ''' <summary>
     ''' Only attribute and child-node entries are removed; EnsureSection entries stay
-    ''' registered. Each modification is rebuilt with the same fields Add used.
+    ''' registered. Each modification is rebuilt with the same fields Add used, and the stored
+    ''' one that matches it is removed.
     ''' </summary>
     Public Sub Remove(ByVal webApp As Administration.SPWebApplication)
         Dim attrMod As SPWebConfigModification
         For Each WCE As ModificationEntry In AttributeEntries
             attrMod = CreateModification(WCE.Name, WCE.XPath, WCE.Value, SPWebConfigModification.SPWebConfigModificationType.EnsureAttribute)
-            webApp.WebConfigModifications.Remove(attrMod)
+            RemoveModification(webApp, attrMod)
         Next
         Dim childNodeMod As SPWebConfigModification
         For Each WCE As ModificationEntry In ChildNodeEntries
             childNodeMod = CreateModification(WCE.Name, WCE.XPath, WCE.Value, SPWebConfigModification.SPWebConfigModificationType.EnsureChildNode)
-            webApp.WebConfigModifications.Remove(childNodeMod)
+            RemoveModification(webApp, childNodeMod)
         Next
+        webApp.Update()
         SPFarm.Local.Services.GetValue(Of SPWebService)().ApplyWebConfigModifications()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the stored modifications with the same name, path, type and owner: a newly built
+    ''' modification is never the stored instance itself.
+    ''' </summary>
+    Private Shared Sub RemoveModification(ByVal webApp As SPWebApplication, ByVal modification As SPWebConfigModification)
+        For Each stored As SPWebConfigModification In webApp.WebConfigModifications.ToList()
+            If stored.Name = modification.Name AndAlso stored.Path = modification.Path AndAlso stored.Type = modification.Type AndAlso stored.Owner = modification.Owner Then
+                webApp.WebConfigModifications.Remove(stored)
+            End If
+        Next
     End Sub
 
     ''' <summary>
@@ -164,7 +178,7 @@ Friend Class SPWebConfig
         ' called here, so the caller must persist and apply the change.
         If Not IsNothing(webApp) Then
             If removeFlg Then
-                webApp.WebConfigModifications.Remove(HttpHandlerInWebConfig)
+                RemoveModification(webApp, HttpHandlerInWebConfig)
             Else
                 webApp.WebConfigModifications.Add(HttpHandlerInWebConfig)
             End If

@@ -286,14 +286,13 @@ Friend Class WebConfigSettings
                 comp = GetSystemElement("compilation")
             End If
             Dim assmbDone As Boolean = False
-            ' Every assemblies child is checked. The existing XML is lowercased but
-            ' assemblyName is not, so a match needs assemblyName in lower case. The test is a
-            ' substring match.
+            ' Every assemblies child is checked. Both the existing XML and assemblyName are
+            ' lowercased, and the test is a substring match.
             For Each assmbNode As XmlNode In DirectCast(comp, XmlElement).ChildNodes
                 If assmbNode.Name.ToLowerInvariant = "assemblies" Then
                     assmbDone = True
 
-                    If Not assmbNode.InnerXml Is Nothing AndAlso Not assmbNode.InnerXml.ToLowerInvariant.Contains(assemblyName) Then
+                    If Not assmbNode.InnerXml Is Nothing AndAlso Not assmbNode.InnerXml.ToLowerInvariant.Contains(assemblyName.ToLowerInvariant) Then
                         Dim xMLDocument As XmlDocument = New XmlDocument
                         xMLDocument.LoadXml(reference)
                         Dim xnode As XmlNode = xMLDocument.DocumentElement
