@@ -169,6 +169,13 @@ Public Class ComponentDefinitionTests
         Assert.Equal({"Amount"}, Names(cdf.SelectCompositors(pairs)))
         Assert.Equal({"AmountFilter"}, Names(cdf.SelectCompositors({New ComponentDefinitionTypes.NameValuePair("FilterOperator", "=")})))
         Assert.Equal(11, cdf.SelectCompositors(Nothing).Count)
+
+        ' Search buttons are the Buttons of the panel whose command is Search.
+        For Each button In {Group("SearchButton", "Button", "OrdersTable"), Group("OtherSearch", "Button", "OtherTable"), Group("ClearButton", "Button", "OrdersTable")}
+            button.AddOrModifyProperty("Button-CommandName", If(button.Name = "ClearButton", "Clear", "Search"), False)
+            Add(cdf, button)
+        Next
+        Assert.Equal({"SearchButton"}, Names(cdf.GetSearchButtons("OrdersTable")))
     End Sub
 
     <Fact>
@@ -182,6 +189,10 @@ Public Class ComponentDefinitionTests
         Assert.True(cdf.RenameCompositor("Discount", "Rebate"))
         Assert.False(cdf.IsCompositorExisting("Discount"))
         Assert.Equal("Rebate", cdf.GetCompositor("Rebate").Name)
+        ' A name in use is refused, and both compositors stay as they were.
+        Assert.Throws(Of ArgumentException)(Function() cdf.RenameCompositor("Rebate", "Subtotal"))
+        Assert.Equal("Rebate", cdf.GetCompositor("Rebate").Name)
+        Assert.Equal("Subtotal", cdf.GetCompositor("Subtotal").Name)
         cdf.CreateOrUpdateCompositorAttribute("Rebate", "CssClass", "a")
         Assert.True(cdf.UpdateCompositorAttribute("Rebate", "CssClass", "b"))
         Assert.False(cdf.UpdateCompositorAttribute("Rebate", "Missing", "b"))
@@ -240,12 +251,7 @@ Public Class ComponentDefinitionTests
         cycleB.AddOrModifyProperty("DisplayFormula", "=Page.CycleA.Value", False)
         Add(cdf, cycleB)
 
-        Dim ns As New XmlNamespaceManager(New NameTable)
-        ns.AddNamespace("d", "http://www.galvavik.com/designer")
-        Dim order As New List(Of String)
-        For Each node As XPathNavigator In cdf.SortCompByFormula().CreateNavigator().Select("//d:ContainedComponent/d:Name", ns)
-            order.Add(node.Value)
-        Next
+        Dim order As List(Of String) = SortedNames(cdf)
         Assert.Equal(14, order.Count)
         Assert.True(order.IndexOf("Discount") > order.IndexOf("Subtotal"))
         Assert.True(order.IndexOf("Subtotal") > order.IndexOf("AmountFilter"))
@@ -256,7 +262,25 @@ Public Class ComponentDefinitionTests
         Assert.Equal("RowTotal", cdf.GetCompositorPassthroughAttribute("Amount", "InternalUse:ControlsToResetAfterPostBack"))
         Assert.Equal("RowTotal", cdf.GetCompositorPassthroughAttribute("OrdersTable", "InternalUse:ControlsToResetAfterRowDataBind"))
         Assert.False(cdf.IsCompositorPassThroughAttributeExisting("Discount", "InternalUse:ControlsToResetAfterPostBack"))
+
+        ' A row search for a value that names no compositor sends its reader to the end.
+        cdf = BuildPage()
+        Dim status As ComponentAttributeGroup = Group("Status", "FieldValue", "OrdersTable")
+        status.CreateOrUpdateAttribute("InsideItemTemplate", "True")
+        status.AddOrModifyProperty("Formula", "=OrdersTableRow.Search(""Open"")", False)
+        Add(cdf, status)
+        Assert.Equal("Status", SortedNames(cdf).Last())
     End Sub
+
+    Private Shared Function SortedNames(ByVal cdf As ComponentDefinition) As List(Of String)
+        Dim ns As New XmlNamespaceManager(New NameTable)
+        ns.AddNamespace("d", "http://www.galvavik.com/designer")
+        Dim order As New List(Of String)
+        For Each node As XPathNavigator In cdf.SortCompByFormula().CreateNavigator().Select("//d:ContainedComponent/d:Name", ns)
+            order.Add(node.Value)
+        Next
+        Return order
+    End Function
 
     <Fact>
     Public Sub DefinitionCacheGivesOneInstancePerFileUntilItChanges()

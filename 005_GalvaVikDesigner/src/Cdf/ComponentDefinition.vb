@@ -695,14 +695,13 @@ Public Class ComponentDefinition
                 Dim matchArgs As MatchCollection = Regex.Matches(matchSrch.Value, regextractctrl)
                 For Each matcharg As Match In matchArgs
                   Dim controlName As String = matcharg.Value.Trim(CType("""", Char))
-                  ' dependsOn always holds this compositor's key. dependentOnMe.Item throws
-                  ' KeyNotFoundException when the quoted name is not a compositor, so quoted names
-                  ' here must be existing compositor names.
+                  ' dependsOn always holds this compositor's key. As above, a quoted name that is
+                  ' not a compositor, such as a searched value, enters only the dependsOn list.
                   If Not dependsOn.Item(compositor.Name).Contains(controlName) Then
                     dependsOn.Item(compositor.Name).Add(controlName)
                     dependencyFound = True
                   End If
-                  If Not dependentOnMe.Item(controlName).Contains(compositor.Name) Then
+                  If dependentOnMe.ContainsKey(controlName) AndAlso Not dependentOnMe.Item(controlName).Contains(compositor.Name) Then
                     dependentOnMe.Item(controlName).Add(compositor.Name)
                     dependencyFound = True
                   End If
@@ -1252,7 +1251,8 @@ Public Class ComponentDefinition
     Dim attrGroup As ComponentAttributeGroup
     If panelControlName = "" Then Return CType(fieldList.ToArray(GetType(ComponentAttributeGroup)), ComponentAttributeGroup())
     For Each attrGroup In subComponentAttributeGroups.Values
-      If (attrGroup.GetAttribute("Type") = "Button" OrElse _
+      If (attrGroup.GetAttribute("Type") = "Button" AndAlso _
+          attrGroup.GetAttribute("InsideControl") = panelControlName AndAlso _
           attrGroup.IsPropertyExists("Button-CommandName") AndAlso _
          attrGroup.GetPropertyString("Button-CommandName") = "Search") Then
         fieldList.Add(attrGroup)
@@ -1816,6 +1816,9 @@ Public Class ComponentDefinition
                               ByVal attributeValue As String) As Boolean
     If Not subComponentAttributeGroups.Contains(compositorName) Then
       Throw New ArgumentException("Compositor " + compositorName + " not found")
+    End If
+    If attributeName = "Name" AndAlso attributeValue <> compositorName AndAlso subComponentAttributeGroups.Contains(attributeValue) Then
+      Throw New ArgumentException("Compositor " + attributeValue + " already exists")
     End If
 
     Dim attrGrpOfCompositor As ComponentAttributeGroup = CType(subComponentAttributeGroups.Item(compositorName), ComponentAttributeGroup)
