@@ -72,12 +72,13 @@ Partial Public Class DataLayout
         Dim temp As Type = GetType(DataLayout)
         Dim ser As XmlSerializer = New XmlSerializer(temp)
         ' Exceptions from opening or deserializing the file reach the caller.
-        Dim sr As StreamReader = New StreamReader(path)
+        Using sr As StreamReader = New StreamReader(path)
 
-        Dim s As DataLayout = CType(ser.Deserialize(sr), DataLayout)
-        sr.Close()
+            Dim s As DataLayout = CType(ser.Deserialize(sr), DataLayout)
+            sr.Close()
 
-        Return s
+            Return s
+        End Using
     End Function
 
     Public Function GetXMLString() As String

@@ -214,12 +214,13 @@ Public Class LayoutDefinition
         Dim temp As Type = GetType(LayoutDefinition)
         Dim ser As XmlSerializer = New XmlSerializer(temp)
         ' Read failures and malformed XML throw to the caller, unlike GetLayoutFromString.
-        Dim sr As StreamReader = New StreamReader(path)
+        Using sr As StreamReader = New StreamReader(path)
 
-        Dim s As LayoutDefinition = CType(ser.Deserialize(sr), LayoutDefinition)
-        sr.Close()
+            Dim s As LayoutDefinition = CType(ser.Deserialize(sr), LayoutDefinition)
+            sr.Close()
 
-        Return s
+            Return s
+        End Using
     End Function
 
     Public Shared Function SaveToXML(ByVal path As String, ByVal myLayout As LayoutDefinition) As Boolean
@@ -227,9 +228,10 @@ Public Class LayoutDefinition
         Dim ser As XmlSerializer = New XmlSerializer(temp)
         ' StreamWriter overwrites an existing file and writes UTF-8. The function returns True
         ' or throws; it never returns False.
-        Dim sr As StreamWriter = New StreamWriter(path)
-        ser.Serialize(sr, myLayout)
-        sr.Close()
+        Using sr As StreamWriter = New StreamWriter(path)
+            ser.Serialize(sr, myLayout)
+            sr.Close()
+        End Using
         Return True
     End Function
     Public Shared Function GetLayoutFromString(ByVal layoutDef As String) As LayoutDefinition
