@@ -180,11 +180,11 @@ Public NotInheritable Class CacheUtilsCommon
 #Region "File"
 
     Private Shared Function GetCachedFile(ByVal filepath As String) As String
-        Return CStr(GetData(filepath, True))
+        Return CStr(GetData(System.IO.Path.GetFullPath(filepath), True))
     End Function
 
     ''' <summary>
-    ''' The key is the full path. FileDependency expires the entry once the file changes on disk,
+    ''' The key is the full path, under which GetFile and RemoveFile look it up. FileDependency expires the entry once the file changes on disk,
     ''' and the next GetFile then rereads it. High priority makes scavenging evict it after
     ''' lower-priority items.
     ''' </summary>
@@ -218,7 +218,7 @@ Public NotInheritable Class CacheUtilsCommon
     End Function
 
     Public Shared Sub RemoveFile(ByVal filePath As String)
-        RemoveItem(filePath)
+        RemoveItem(System.IO.Path.GetFullPath(filePath))
     End Sub
 
 

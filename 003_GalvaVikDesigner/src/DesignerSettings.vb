@@ -3759,6 +3759,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _pageFooter = value
+            UpdateSetting(ConfigurationKey.PageFooter, value.ToString())
         End Set
     End Property
 
@@ -3768,6 +3769,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _pageHeader = value
+            UpdateSetting(ConfigurationKey.PageHeader, value.ToString())
         End Set
     End Property
 
@@ -3797,6 +3799,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _MenuControl = value
+            UpdateSetting(ConfigurationKey.MenuControl, value.ToString())
         End Set
     End Property
 
@@ -3806,6 +3809,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _EditSelectRecord = value
+            UpdateSetting(ConfigurationKey.EditSelectRecord, value.ToString())
         End Set
     End Property
     Public Property ShowSearchPage() As Boolean
@@ -3814,6 +3818,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _ShowSearchPage = value
+            UpdateSetting(ConfigurationKey.ShowSearchPage, value.ToString())
         End Set
     End Property
     Public Property EditSearchPage() As Boolean
@@ -3822,6 +3827,7 @@ Public Class DesignerSettings
         End Get
         Set(ByVal value As Boolean)
             _EditSearchPage = value
+            UpdateSetting(ConfigurationKey.EditSearchPage, value.ToString())
         End Set
     End Property
 

@@ -413,7 +413,7 @@ Public Module SharedUtils
            Dim colors As New List(Of String)()
 
            If IsCameleonTheme(apptheme) Then
-               colors = GetCameleonThemeColors(apptheme)
+               colors = If(GetCameleonThemeColors(apptheme), colors)
            Else
                colors.Add(apptheme)
            End If
@@ -740,66 +740,71 @@ Public Module SharedUtils
 
 	Public Function GetVS2002Directory() As String
 		Dim regKeyPath As String = "Software\Microsoft\VisualStudio\7.0"
-		Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
-		' The install is reported only if the registry InstallDir also exists on disk.
-		If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
-			Dim installDir As String = regKey.GetValue("InstallDir").ToString()
-			If Directory.Exists(installDir) Then
-				Return installDir
+		Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
+			' The install is reported only if the registry InstallDir also exists on disk.
+			If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
+				Dim installDir As String = regKey.GetValue("InstallDir").ToString()
+				If Directory.Exists(installDir) Then
+					Return installDir
+				End If
 			End If
-		End If
+		End Using
 
 		Return Nothing
 	End Function
 
 	Public Function GetVS2003Directory() As String
 		Dim regKeyPath As String = "Software\Microsoft\VisualStudio\7.1"
-		Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
-		If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
-			Dim installDir As String = regKey.GetValue("InstallDir").ToString()
-			If Directory.Exists(installDir) Then
-				Return installDir
+		Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
+			If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
+				Dim installDir As String = regKey.GetValue("InstallDir").ToString()
+				If Directory.Exists(installDir) Then
+					Return installDir
+				End If
 			End If
-		End If
+		End Using
 
 		Return Nothing
 	End Function
 
 	Public Function GetVS2005Directory() As String
 		Dim regKeyPath As String = "Software\Microsoft\VisualStudio\8.0"
-		Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
-		If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
-			Dim installDir As String = regKey.GetValue("InstallDir").ToString()
-			If Directory.Exists(installDir) Then
-				Return installDir
+		Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
+			If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
+				Dim installDir As String = regKey.GetValue("InstallDir").ToString()
+				If Directory.Exists(installDir) Then
+					Return installDir
+				End If
 			End If
-		End If
+		End Using
 
 		Return Nothing
 	End Function
 
        Public Function GetVS2008Directory() As String
            Dim regKeyPath As String = "Software\Microsoft\VisualStudio\9.0"
-           Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
-           If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
-               Dim installDir As String = regKey.GetValue("InstallDir").ToString()
-               If Directory.Exists(installDir) Then
-                   Return installDir
+           Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
+               If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
+                   Dim installDir As String = regKey.GetValue("InstallDir").ToString()
+                   If Directory.Exists(installDir) Then
+                       Return installDir
+                   End If
                End If
-           End If
+           End Using
 
            Return Nothing
        End Function
 
        Public Function GetVS2010Directory() As String
            Dim regKeyPath As String = "Software\Microsoft\VisualStudio\10.0"
-           Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
-           If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
-               Dim installDir As String = regKey.GetValue("InstallDir").ToString()
-               If Directory.Exists(installDir) Then
-                   Return installDir
+           Using regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(regKeyPath, False)
+               If Not IsNothing(regKey) AndAlso Not IsNothing(regKey.GetValue("InstallDir")) Then
+                   Dim installDir As String = regKey.GetValue("InstallDir").ToString()
+                   If Directory.Exists(installDir) Then
+                       Return installDir
+                   End If
                End If
-           End If
+           End Using
 
            Return Nothing
        End Function
@@ -1095,10 +1100,12 @@ Public Module SharedUtils
                Dim colors As New List(Of String)()
                Dim isCameleon As Boolean = IsCameleonTheme(theme)
                If isCameleon Then
-                   colors = GetCameleonThemeColors(theme)
+                   colors = If(GetCameleonThemeColors(theme), colors)
                Else
                    colors.Add(theme)
                End If
+               ' A Cameleon theme without colors has no style file to read.
+               If colors.Count = 0 Then Return False
 
                For Each color As String In colors
                    styleFile = appDir + "\App_Themes\" + color + "\BaseStyles.css"
@@ -1226,7 +1233,9 @@ Public Module SharedUtils
                    Var_Width -= 1
                    If bitmap.GetPixel(x, 0).R <> Color.White.R Then Exit For
                Next
+               g.Dispose()
            End If
+           bitmap.Dispose()
 
            Return Var_Width
        End Function
