@@ -184,9 +184,9 @@ Public NotInheritable Class CacheUtilsCommon
     End Function
 
     ''' <summary>
-    ''' The key is the full path, under which GetFile and RemoveFile look it up. FileDependency expires the entry once the file changes on disk,
-    ''' and the next GetFile then rereads it. High priority makes scavenging evict it after
-    ''' lower-priority items.
+    ''' The key is the full path, under which GetFile and RemoveFile look it up. FileDependency
+    ''' expires the entry once the file changes on disk, and the next GetFile then rereads it.
+    ''' High priority makes scavenging evict it after lower-priority items.
     ''' </summary>
     Private Shared Sub AddCacheItem(ByVal filepath As String, ByVal item As String)
         filepath = System.IO.Path.GetFullPath(filepath)
