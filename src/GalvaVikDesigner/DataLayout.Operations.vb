@@ -172,19 +172,19 @@ Partial Public Class DataLayout
             If found Then
                 Dim arr As ArrayList = New ArrayList
                 arr.AddRange(Me.TableAttributes)
-                Dim x As Boolean = False
-                Dim y As AttributeType = Nothing
+                Dim matched As Boolean = False
+                Dim matchedAttribute As AttributeType = Nothing
 
                 For Each att As AttributeType In arr
                     If att.Name.ToLowerInvariant = attributeName.ToLowerInvariant Then
-                        x = True
-                        y = att
+                        matched = True
+                        matchedAttribute = att
                         Exit For
                     End If
                 Next
 
-                If x Then
-                    arr.Remove(y)
+                If matched Then
+                    arr.Remove(matchedAttribute)
                     Me.TableAttributes = CType(arr.ToArray(GetType(AttributeType)), AttributeType())
                 End If
             End If

@@ -145,7 +145,7 @@ Public MustInherit Class TableGridLayout
            ' This sentinel means nothing was found, and it becomes 0 on return.
            Dim selColIndex As Integer = 999999
            If DataLayout IsNot Nothing AndAlso DataLayout.Row IsNot Nothing Then
-               Dim foundColorIndex As Boolean = False
+               Dim foundColumnIndex As Boolean = False
 
                Dim row As RowControl
 
@@ -169,7 +169,7 @@ Public MustInherit Class TableGridLayout
                                    selColIndex = currentSelColIndex - 1
                                End If
 
-                               foundColorIndex = True
+                               foundColumnIndex = True
                                Exit For
                            End If
 
@@ -178,7 +178,7 @@ Public MustInherit Class TableGridLayout
 
                    ' The search stops after the first row holding a match, so later rows never
                    ' lower the index.
-                   If foundColorIndex = True Then
+                   If foundColumnIndex = True Then
                        Exit For
                    End If
                Next
