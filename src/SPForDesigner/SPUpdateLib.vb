@@ -58,17 +58,17 @@ Public Class SPUpdateLib
         ' "Portal". It also names the resources subfolder and the log file.
         Dim appName As String = properties.Definition.DisplayName.Replace("_Deploy", "")
 
-        Dim sp_Site As SPWebApplication = Nothing
+        Dim webApp As SPWebApplication = Nothing
         Dim iisSettingPath As String = ""
 
-        sp_Site = GetWebAppFromProperty(properties)
+        webApp = GetWebAppFromProperty(properties)
 
         'Instead of using wss_content virtual directory, we use the IIS setting to get to the physical location of the site
         Try
             Dim iisSetting As SPIisSettings
-            ' Only the first zone returned is used. Any exception, including sp_Site being
+            ' Only the first zone returned is used. Any exception, including webApp being
             ' Nothing, leaves the path empty and the deployment is skipped.
-            For Each urlZone As KeyValuePair(Of Microsoft.SharePoint.Administration.SPUrlZone, Microsoft.SharePoint.Administration.SPIisSettings) In sp_Site.IisSettings
+            For Each urlZone As KeyValuePair(Of Microsoft.SharePoint.Administration.SPUrlZone, Microsoft.SharePoint.Administration.SPIisSettings) In webApp.IisSettings
                 iisSetting = urlZone.Value
                 iisSettingPath = iisSetting.Path.FullName
                 Exit For
@@ -79,10 +79,10 @@ Public Class SPUpdateLib
 
         ' A missing web application or site path skips the deployment silently, with no log and no
         ' error.
-        If IsNothing(sp_Site) OrElse String.IsNullOrEmpty(iisSettingPath) Then
+        If IsNothing(webApp) OrElse String.IsNullOrEmpty(iisSettingPath) Then
             'Do nothing
         Else
-            Finish_Deployment(appName, iisSettingPath, sp_Site)
+            Finish_Deployment(appName, iisSettingPath, webApp)
         End If
     End Sub
 

@@ -151,9 +151,9 @@ Friend Class SPWebConfig
     ''' </summary>
     Private Function CreateModification(ByVal nm As String, ByVal xp As String, ByVal val As String, ByVal typ As SPWebConfigModification.SPWebConfigModificationType) As SPWebConfigModification
         Dim retval As New SPWebConfigModification(nm, xp)
-        Dim appearance = SPUpdateLib.MYappName
-        If appearance = "" Then appearance = "SPForDesigner"
-        retval.Owner = appearance
+        Dim owner = SPUpdateLib.MYappName
+        If owner = "" Then owner = "SPForDesigner"
+        retval.Owner = owner
         retval.Sequence = 0
         retval.Type = typ
         retval.Value = val

@@ -10,7 +10,7 @@ Imports System.Xml
 ''' </summary>
 Friend Class WebConfigSettings
 
-    Friend Const WebConfigSystemSettingGlogalization As String = "globalization"
+    Friend Const WebConfigSystemSettingGlobalization As String = "globalization"
     Friend Const WebConfigurationAppSettings As String = "appSettings"
     Friend Const WebConfigurationSystemWeb As String = "system.web"
     ''' <summary>
@@ -105,8 +105,8 @@ Friend Class WebConfigSettings
             Try
                 Me._configXML = CreateXmlDocument((GetFileContent(Me._filePath)))
                 Exit While
-            Catch exception1 As Exception
-                message = String.Concat("The following error happens on web.config:" & vbCrLf & vbCrLf & "  ", exception1.Message, vbCrLf & vbCrLf, "Please fix this error and then click OK.")
+            Catch ex As Exception
+                message = String.Concat("The following error happens on web.config:" & vbCrLf & vbCrLf & "  ", ex.Message, vbCrLf & vbCrLf, "Please fix this error and then click OK.")
                 Throw New Exception(message)
             End Try
         End While
@@ -137,12 +137,12 @@ Friend Class WebConfigSettings
     ''' the element exists without the attribute.
     ''' </summary>
     Friend Function GetSystemSetting(ByVal element As String, ByVal key As String) As String
-        Dim enumerate As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
-        If IsNothing(enumerate) Then Return Nothing
+        Dim systemWeb As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
+        If IsNothing(systemWeb) Then Return Nothing
 
-        Dim xMLElement2 As XmlElement = enumerate.Item(element)
-        If (Not IsNothing(xMLElement2)) Then
-            Return xMLElement2.GetAttribute(key)
+        Dim settingElement As XmlElement = systemWeb.Item(element)
+        If (Not IsNothing(settingElement)) Then
+            Return settingElement.GetAttribute(key)
         Else
             Return Nothing
         End If
@@ -150,12 +150,12 @@ Friend Class WebConfigSettings
 
     Friend Function GetSystemElement(ByVal element As String) As XmlNode
 
-        Dim enumerate As XmlNode = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
-        If IsNothing(enumerate) Then Return Nothing
+        Dim systemWeb As XmlNode = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
+        If IsNothing(systemWeb) Then Return Nothing
 
-        Dim xMLElement2 As XmlNode = enumerate.Item(element)
+        Dim settingElement As XmlNode = systemWeb.Item(element)
 
-        Return xMLElement2
+        Return settingElement
     End Function
 
     ''' <summary>
@@ -189,13 +189,13 @@ Friend Class WebConfigSettings
     ''' Unlike GetSystemSetting, this requires system.web to exist.
     ''' </summary>
     Friend Function GetPagesSetting(ByVal element As String, ByVal key As String) As String
-        Dim xMLElement As XmlNode = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
-        Dim xnode As XmlNode = xMLElement("pages")
+        Dim systemWeb As XmlNode = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
+        Dim xnode As XmlNode = systemWeb("pages")
         If IsNothing(xnode) Then Return Nothing
 
-        Dim xMLElement2 As XmlElement = xnode.Item(element)
-        If (Not IsNothing(xMLElement2)) Then
-            Return xMLElement2.GetAttribute(key)
+        Dim settingElement As XmlElement = xnode.Item(element)
+        If (Not IsNothing(settingElement)) Then
+            Return settingElement.GetAttribute(key)
         Else
             Return Nothing
         End If
@@ -221,14 +221,14 @@ Friend Class WebConfigSettings
     ''' culture="en-US"/&gt;.
     ''' </summary>
     Friend Function SetSystemSetting(ByVal element As String, ByVal key As String, ByVal value As String) As Boolean
-        Dim xMLElement As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
-        If IsNothing(xMLElement) Then Return False
-        Dim xMLElement2 As XmlElement = xMLElement.Item(element)
-        If IsNothing(xMLElement2) Then
-            xMLElement2 = Me._configXML.CreateElement(element)
-            xMLElement.AppendChild(xMLElement2)
+        Dim systemWeb As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
+        If IsNothing(systemWeb) Then Return False
+        Dim settingElement As XmlElement = systemWeb.Item(element)
+        If IsNothing(settingElement) Then
+            settingElement = Me._configXML.CreateElement(element)
+            systemWeb.AppendChild(settingElement)
         End If
-        xMLElement2.SetAttribute(key, value)
+        settingElement.SetAttribute(key, value)
         Return True
     End Function
 
@@ -237,15 +237,15 @@ Friend Class WebConfigSettings
     ''' is replaced; otherwise the node is appended.
     ''' </summary>
     Friend Function SetSystemElement(ByVal element As String, ByVal value As XmlNode) As Boolean
-        Dim xMLElement As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
-        If IsNothing(xMLElement) Then Return False
+        Dim systemWeb As XmlElement = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
+        If IsNothing(systemWeb) Then Return False
 
         value = Me._configXML.ImportNode(value, True)
-        Dim xMLElement2 As XmlNode = xMLElement.Item(element)
-        If IsNothing(xMLElement2) Then
-            xMLElement.AppendChild(value)
+        Dim settingElement As XmlNode = systemWeb.Item(element)
+        If IsNothing(settingElement) Then
+            systemWeb.AppendChild(value)
         Else
-            xMLElement.ReplaceChild(value, xMLElement2)
+            systemWeb.ReplaceChild(value, settingElement)
         End If
         Return True
     End Function
