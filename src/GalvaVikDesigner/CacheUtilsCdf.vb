@@ -108,11 +108,11 @@ Public NotInheritable Class CacheUtilsCdf
         filePath = Path.GetFullPath(filePath)
 
         Dim expiration As Expirations.FileDependency = New FileDependency(filePath)
-        Dim i() As ICacheItemExpiration = {expiration}
+        Dim dependencies() As ICacheItemExpiration = {expiration}
         CM.Add(key, item, _
         CacheItemPriority.High, _
         Nothing, _
-        i)
+        dependencies)
     End Sub
 
     Private Shared Function CreateComponentDefinition(ByVal filePath As String) As ComponentDefinition
@@ -120,18 +120,18 @@ Public NotInheritable Class CacheUtilsCdf
     End Function
 
     Public Shared Function GetComponentDefinition(ByVal filePath As String) As ComponentDefinition
-        Dim nvcItem As ComponentDefinition
+        Dim definition As ComponentDefinition
         Dim keyForComponentDefinition As String = CreateKeyForComponentDefinition(filePath)
-        nvcItem = GetCachedComponentDefinition(keyForComponentDefinition)
+        definition = GetCachedComponentDefinition(keyForComponentDefinition)
 
         ' A missing entry and an expired one both rebuild from the file and re-add under the same
         ' key.
-        If IsNothing(nvcItem) Then
-            nvcItem = CreateComponentDefinition(filePath)
-            AddCacheItem(keyForComponentDefinition, nvcItem, filePath)
+        If IsNothing(definition) Then
+            definition = CreateComponentDefinition(filePath)
+            AddCacheItem(keyForComponentDefinition, definition, filePath)
         End If
 
-        Return nvcItem
+        Return definition
     End Function
 
     Public Shared Sub Flush()

@@ -1,6 +1,6 @@
 Public Class ComponentDefinitionCache
-    Public Shared Function GetComponentDefinition(ByVal cbfPath As String, ByVal writeMode As Boolean) As Cdf.ComponentDefinition
-        ' writeMode is not passed on, so the result depends only on cbfPath.
-        Return CacheUtilsCdf.GetComponentDefinition(cbfPath)
+    Public Shared Function GetComponentDefinition(ByVal cdfPath As String, ByVal writeMode As Boolean) As Cdf.ComponentDefinition
+        ' writeMode is not passed on, so the result depends only on cdfPath.
+        Return CacheUtilsCdf.GetComponentDefinition(cdfPath)
     End Function
 End Class

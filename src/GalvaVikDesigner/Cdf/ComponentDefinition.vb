@@ -720,7 +720,7 @@ Public Class ComponentDefinition
     If dependencyFound Then 'check for existence of circular dependency'
       Dim ctrlToRemove As List(Of String)
       Dim ctrlAdded As Hashtable = New Hashtable()
-      Dim alreadyAdded As Boolean
+      Dim dependenciesAdded As Boolean
       Dim newDependsOn As List(Of String)
       Dim orderedList As New List(Of ComponentAttributeGroup)  'to store components in order'
 
@@ -732,28 +732,27 @@ Public Class ComponentDefinition
       ' as compositors.
       While orderedList.Count < subComponentAttributeGroups.Count
 
-        Dim ctrlAddedCount As Boolean = False
+        Dim ctrlAddedInPass As Boolean = False
         dependsOnEnum.Reset()
         While dependsOnEnum.MoveNext()
           Dim ctrl As String = dependsOnEnum.Key.ToString()
           If Me.IsCompositorExisting(ctrl) AndAlso Not ctrlAdded.ContainsKey(ctrl) Then
-            alreadyAdded = True
+            dependenciesAdded = True
             newDependsOn = CType(dependsOnEnum.Value, List(Of String))
             For Each myCtrl As String In newDependsOn
               If Not ctrlAdded.ContainsKey(myCtrl) Then
-                alreadyAdded = False
+                dependenciesAdded = False
                 'handles cyclic dependency - if has anyone to be found is not in the list, don't add, treat as dead control'
               End If
             Next
-            If alreadyAdded Then
+            If dependenciesAdded Then
               ctrlAdded.Add(ctrl, Nothing)
               orderedList.Add(GetCompositor(ctrl))
-              ' Despite its name, this flag only records that the current pass placed something.
-              ctrlAddedCount = True  'mark false when there is an infinite cyclic dependency and we are not able to add anymore controls even after looping through all'
+              ctrlAddedInPass = True  'mark false when there is an infinite cyclic dependency and we are not able to add anymore controls even after looping through all'
             End If
           End If
         End While
-        If Not ctrlAddedCount Then 'true only when there is no infinite cyclic dependency and if there is a control added during looping through'
+        If Not ctrlAddedInPass Then 'true only when there is no infinite cyclic dependency and if there is a control added during looping through'
           Exit While
         End If
       End While
@@ -1646,12 +1645,12 @@ Public Class ComponentDefinition
     Return selfAttributeGroup.GetAttribute(attributeName, defaultVal)
   End Function
 
-  Function GetDeviceSize(ByVal cbf As ComponentDefinition) As String
-    Return cbf.xmlComponentDefinition.Self.DeviceSize
+  Function GetDeviceSize(ByVal cdf As ComponentDefinition) As String
+    Return cdf.xmlComponentDefinition.Self.DeviceSize
   End Function
 
-  Function GetMasterLayout(ByVal cbf As ComponentDefinition) As String
-    Return cbf.xmlComponentDefinition.Self.MasterLayout
+  Function GetMasterLayout(ByVal cdf As ComponentDefinition) As String
+    Return cdf.xmlComponentDefinition.Self.MasterLayout
   End Function
 
   Function RemoveCompositor(ByVal compositorName As String, Optional ByVal ignoreException As Boolean = False) As Boolean
