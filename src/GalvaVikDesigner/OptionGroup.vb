@@ -138,11 +138,11 @@ Public Class OptionGroup
     ''' StringWriter is UTF-16, so the XML declaration in the result says utf-16. Saving the string
     ''' to a file in another encoding leaves that declaration wrong.
     ''' </summary>
-    Public Shared Function SaveToXMLstring(ByVal myPage As OptionGroup) As String
+    Public Shared Function SaveToXMLstring(ByVal myGroup As OptionGroup) As String
         Dim myType As Type = GetType(OptionGroup)
         Dim mySer As New XmlSerializer(myType)
         Dim sWriter As New StringWriter
-        mySer.Serialize(sWriter, myPage)
+        mySer.Serialize(sWriter, myGroup)
         Dim myStr As String = sWriter.ToString()
         sWriter.Close()
         Return myStr
@@ -358,11 +358,11 @@ Public Class [Option]
         Return myObj
     End Function
 
-    Public Shared Function SaveToXMLstring(ByVal myPage As [Option]) As String
+    Public Shared Function SaveToXMLstring(ByVal myOption As [Option]) As String
         Dim myType As Type = GetType([Option])
         Dim mySer As New XmlSerializer(myType)
         Dim sWriter As New StringWriter
-        mySer.Serialize(sWriter, myPage)
+        mySer.Serialize(sWriter, myOption)
         Dim myStr As String = sWriter.ToString()
         sWriter.Close()
         Return myStr
@@ -530,11 +530,11 @@ Public Class OptnListItem
         Return myObj
     End Function
 
-    Public Shared Function SaveToXMLstring(ByVal myPage As OptnListItem) As String
+    Public Shared Function SaveToXMLstring(ByVal myItem As OptnListItem) As String
         Dim myType As Type = GetType(OptnListItem)
         Dim mySer As New XmlSerializer(myType)
         Dim sWriter As New StringWriter
-        mySer.Serialize(sWriter, myPage)
+        mySer.Serialize(sWriter, myItem)
         Dim myStr As String = sWriter.ToString()
         sWriter.Close()
         Return myStr
