@@ -96,7 +96,7 @@ Public Class AttributeType
             ' update the value
             Dim attr As AttributeType
             For Each attr In attributes
-                If attr.Name.ToLower.ToLower = name.ToLower Then
+                If attr.Name.ToLower = name.ToLower Then
                     attr.Name = name
                     attr.AttributeValue = value
                 End If

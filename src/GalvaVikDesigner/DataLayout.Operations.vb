@@ -69,8 +69,7 @@ Partial Public Class DataLayout
 
     Public Shared Function GetFromXML(ByVal path As String) As DataLayout
         'path is the circle path: refer by the user's path.
-        Dim temp As Type = GetType(DataLayout)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(DataLayout))
         ' Exceptions from opening or deserializing the file reach the caller.
         Using sr As StreamReader = New StreamReader(path)
 
@@ -82,8 +81,7 @@ Partial Public Class DataLayout
     End Function
 
     Public Function GetXMLString() As String
-        Dim temp As Type = GetType(DataLayout)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(DataLayout))
         Dim sr As StringWriter = New StringWriter()
         ser.Serialize(sr, Me)  'Save to Writer
 
@@ -365,8 +363,7 @@ Partial Public Class DataLayout
 
     Public Shared Function GetFromString(ByVal str As String) As DataLayout
         'path is the circle path: refer by the user's path.
-        Dim temp As Type = GetType(DataLayout)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(DataLayout))
         ' Malformed XML throws to the caller. Unlike LayoutDefinition.GetLayoutFromString,
         ' nothing is caught.
         Dim sr As StringReader = New StringReader(str)

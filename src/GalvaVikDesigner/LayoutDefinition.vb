@@ -91,8 +91,7 @@ Public Class LayoutDefinition
 #End Region
 
     Public Function GetXMLstring() As String
-        Dim temp As Type = GetType(LayoutDefinition)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(LayoutDefinition))
         Dim sr As StringWriter = New StringWriter()
         ser.Serialize(sr, Me)  'Save to Writer
         ' StringWriter is UTF-16, so the XML declaration in the result names utf-16.
@@ -102,11 +101,9 @@ Public Class LayoutDefinition
 
     'clone
     Public Function Clone() As LayoutDefinition
-        Dim ldClone As LayoutDefinition = New LayoutDefinition
         ' This is a deep copy by XML round trip, so only serialized members carry over. A
         ' failed parse gives Nothing, because GetLayoutFromString catches every exception.
-        ldClone = GetLayoutFromString(GetXMLstring)
-        Return ldClone
+        Return GetLayoutFromString(GetXMLstring)
     End Function
 
     ''' <summary>Returns the section. A section represents detail section,
@@ -211,8 +208,7 @@ Public Class LayoutDefinition
 
 
     Public Shared Function GetFromXML(ByVal path As String) As LayoutDefinition
-        Dim temp As Type = GetType(LayoutDefinition)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(LayoutDefinition))
         ' Read failures and malformed XML throw to the caller, unlike GetLayoutFromString.
         Using sr As StreamReader = New StreamReader(path)
 
@@ -224,8 +220,7 @@ Public Class LayoutDefinition
     End Function
 
     Public Shared Function SaveToXML(ByVal path As String, ByVal myLayout As LayoutDefinition) As Boolean
-        Dim temp As Type = GetType(LayoutDefinition)
-        Dim ser As XmlSerializer = New XmlSerializer(temp)
+        Dim ser As XmlSerializer = New XmlSerializer(GetType(LayoutDefinition))
         ' StreamWriter overwrites an existing file and writes UTF-8. The function returns True
         ' or throws; it never returns False.
         Using sr As StreamWriter = New StreamWriter(path)

@@ -49,7 +49,7 @@ Public Class RowControl
     ''' XmlSerializer omits Type when it equals the DefaultValue. When the attribute is absent on
     ''' reading, the constructor value Others stays.
     ''' </summary>
-    <System.Xml.Serialization.XmlAttributeAttribute(), System.ComponentModel.DefaultValueAttribute(3)> _
+    <System.Xml.Serialization.XmlAttributeAttribute(), System.ComponentModel.DefaultValueAttribute(RowSectionType.Others)> _
     Public Property Type() As RowSectionType
         Get
             Return Me.typeField
