@@ -620,7 +620,7 @@ Public Class DesignerSettings
                 ' the enum name, so values written by this class read back.
                 If Not IsNothing(GetSetting(ConfigurationKey.CodeLanguage, Nothing)) AndAlso GetSetting(ConfigurationKey.CodeLanguage, Nothing).Length > 0 Then
                     Try
-                        _CodeLanguage = CType(System.Enum.Parse(GetType(CodeLanguage), GetSetting(ConfigurationKey.CodeLanguage, Nothing)), Integer)
+                        _CodeLanguage = CType(System.Enum.Parse(GetType(CodeLanguage), GetSetting(ConfigurationKey.CodeLanguage, Nothing)), CodeLanguage)
                     Catch
                     End Try
                 End If

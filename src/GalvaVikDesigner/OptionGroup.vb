@@ -126,8 +126,7 @@ Public Class OptionGroup
     ''' root makes Deserialize throw.
     ''' </summary>
     Public Shared Function GetFromString(ByVal str As String) As OptionGroup
-        Dim myType As Type = GetType(OptionGroup)
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType(OptionGroup))
         Dim sReader As New StringReader(str)
         Dim myObj As OptionGroup = CType(mySer.Deserialize(sReader), OptionGroup)
         sReader.Close()
@@ -139,8 +138,7 @@ Public Class OptionGroup
     ''' to a file in another encoding leaves that declaration wrong.
     ''' </summary>
     Public Shared Function SaveToXMLstring(ByVal myGroup As OptionGroup) As String
-        Dim myType As Type = GetType(OptionGroup)
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType(OptionGroup))
         Dim sWriter As New StringWriter
         mySer.Serialize(sWriter, myGroup)
         Dim myStr As String = sWriter.ToString()
@@ -153,11 +151,7 @@ Public Class OptionGroup
     ''' no arrays or child objects with the original, so editing it never changes the source tree.
     ''' </summary>
     Public Function Clone() As OptionGroup
-        Dim clonedThing As OptionGroup
-        Dim myStr As String
-        myStr = SaveToXMLstring(Me)
-        clonedThing = GetFromString(myStr)
-        Return clonedThing
+        Return GetFromString(SaveToXMLstring(Me))
     End Function
 
     ''' <summary>
@@ -350,8 +344,7 @@ Public Class [Option]
 
 
     Public Shared Function GetFromString(ByVal str As String) As [Option]
-        Dim myType As Type = GetType([Option])
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType([Option]))
         Dim sReader As New StringReader(str)
         Dim myObj As [Option] = CType(mySer.Deserialize(sReader), [Option])
         sReader.Close()
@@ -359,8 +352,7 @@ Public Class [Option]
     End Function
 
     Public Shared Function SaveToXMLstring(ByVal myOption As [Option]) As String
-        Dim myType As Type = GetType([Option])
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType([Option]))
         Dim sWriter As New StringWriter
         mySer.Serialize(sWriter, myOption)
         Dim myStr As String = sWriter.ToString()
@@ -369,11 +361,7 @@ Public Class [Option]
     End Function
 
     Public Function Clone() As [Option]
-        Dim clonedThing As [Option]
-        Dim myStr As String
-        myStr = SaveToXMLstring(Me)
-        clonedThing = GetFromString(myStr)
-        Return clonedThing
+        Return GetFromString(SaveToXMLstring(Me))
     End Function
 
     ''' <summary>
@@ -522,8 +510,7 @@ Public Class OptnListItem
     End Property
 
     Public Shared Function GetFromString(ByVal str As String) As OptnListItem
-        Dim myType As Type = GetType(OptnListItem)
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType(OptnListItem))
         Dim sReader As New StringReader(str)
         Dim myObj As OptnListItem = CType(mySer.Deserialize(sReader), OptnListItem)
         sReader.Close()
@@ -531,8 +518,7 @@ Public Class OptnListItem
     End Function
 
     Public Shared Function SaveToXMLstring(ByVal myItem As OptnListItem) As String
-        Dim myType As Type = GetType(OptnListItem)
-        Dim mySer As New XmlSerializer(myType)
+        Dim mySer As New XmlSerializer(GetType(OptnListItem))
         Dim sWriter As New StringWriter
         mySer.Serialize(sWriter, myItem)
         Dim myStr As String = sWriter.ToString()
@@ -541,11 +527,7 @@ Public Class OptnListItem
     End Function
 
     Public Function Clone() As OptnListItem
-        Dim clonedThing As OptnListItem
-        Dim myStr As String
-        myStr = SaveToXMLstring(Me)
-        clonedThing = GetFromString(myStr)
-        Return clonedThing
+        Return GetFromString(SaveToXMLstring(Me))
     End Function
 End Class
 
