@@ -106,10 +106,6 @@ Public Class SPUpdateLib
         Dim siteCollection As SPSiteCollection = Nothing
         Dim webApp As SPWebApplication = Nothing
         Dim webService As SPWebService = Nothing
-        Dim farm As SPFarm = Nothing
-        Dim lookupMethod As String = ""
-
-        Dim parentName As String = ""
 
         ' Farm scope and unknown parents return Nothing, which makes Finish_Deployment do nothing.
         parent = properties.Feature.Parent
@@ -118,18 +114,14 @@ Public Class SPUpdateLib
             web = DirectCast(parent, SPWeb)
             webApp = web.Site.WebApplication
         ElseIf TypeOf parent Is SPSite Then
-            parentName = "SPSite"
             site = DirectCast(parent, SPSite)
             webApp = SPWebApplication.Lookup(New Uri(site.Url))
         ElseIf TypeOf parent Is SPSiteCollection Then
-            parentName = "SPSiteCollection"
             siteCollection = DirectCast(parent, SPSiteCollection)
             webApp = siteCollection.WebApplication
         ElseIf TypeOf parent Is SPWebApplication Then
-            parentName = "SPWebApplication"
             webApp = DirectCast(parent, SPWebApplication)
         ElseIf TypeOf parent Is SPWebService Then
-            parentName = "SPWebService"
             webService = DirectCast(parent, SPWebService)
             ' At web-service scope the first web application that has a feature with this display
             ' name is used.
@@ -140,10 +132,8 @@ Public Class SPUpdateLib
                 End If
             Next
         ElseIf TypeOf parent Is SPFarm Then
-            parentName = "SPFarm"
             webApp = Nothing
         Else
-            parentName = "Unknown"
             webApp = Nothing
         End If
 
@@ -194,8 +184,7 @@ Public Class SPUpdateLib
                     MYwebApp = webApp
                     MYAppModFile = ReadXMLDocument(myAppWebconfigFile)
 
-                    Dim s1 As New SPSecurity.CodeToRunElevated(AddressOf UpdateWebConfigUsingSP)
-                    SPSecurity.RunWithElevatedPrivileges(s1)
+                    SPSecurity.RunWithElevatedPrivileges(AddressOf UpdateWebConfigUsingSP)
 
                     ' UpdateWebConfigUsingSP catches its own exceptions and only records them in
                     ' DebugLogText. A non-empty text is therefore the only sign that the elevated

@@ -164,7 +164,6 @@ Friend Class WebConfigSettings
     ''' followed, and a missing level returns without change.
     ''' </summary>
     Friend Sub RemoveSystemSetting(ByVal element As String, Optional ByVal element2 As String = "", Optional ByVal element3 As String = "")
-        Dim xmlDoc As XmlDocument = Me._configXML
         Dim xnode As XmlNode = Me._configXML.DocumentElement.Item(WebConfigurationSystemWeb)
         If IsNothing(xnode) Then Return 'nothing to remove
         Dim xnode1 As XmlNode = xnode.Item(element)
