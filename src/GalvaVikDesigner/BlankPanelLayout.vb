@@ -1,4 +1,4 @@
-''' <represents the layout type, BlankPanel/>
+''' <summary>Represents the layout type BlankPanel.</summary>
 Public Class BlankPanelLayout : Inherits BaseLayout
 
     Public Sub New(ByVal dataLayout As DataLayout)

@@ -242,7 +242,7 @@ Public Class LayoutDefinition
             ' fetched.
             XmlRead.XmlResolver = Nothing
 
-            'Create a new instance of SampleSerial type
+            'Create a new instance of LayoutDefinition type
 
             Dim Temp As LayoutDefinition
 
@@ -250,7 +250,7 @@ Public Class LayoutDefinition
 
             Dim Ser As New XmlSerializer(GetType(LayoutDefinition))
 
-            'Deseriaze from the XMLReader input source into the tempory SampleSerial
+            'Deseriaze from the XMLReader input source into the tempory LayoutDefinition
             Temp = CType(Ser.Deserialize(XmlRead), LayoutDefinition)
 
             Return Temp
