@@ -336,10 +336,10 @@ Public Class ComponentDefinition
   Public Function GetCompositors() As ComponentAttributeGroup()
     ' The array follows the SortedList key order.
     Dim arr(subComponentAttributeGroups.Count - 1) As ComponentAttributeGroup
-    Dim sensKey As IEnumerator = subComponentAttributeGroups.Keys.GetEnumerator()
+    Dim keyEnum As IEnumerator = subComponentAttributeGroups.Keys.GetEnumerator()
     Dim i As Integer = 0
-    While (sensKey.MoveNext())
-      Dim compositorName As String = CStr(sensKey.Current)
+    While (keyEnum.MoveNext())
+      Dim compositorName As String = CStr(keyEnum.Current)
       arr(i) = CType(subComponentAttributeGroups(compositorName), ComponentAttributeGroup)
       i += 1
     End While
