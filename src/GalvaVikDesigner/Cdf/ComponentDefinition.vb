@@ -352,6 +352,15 @@ Public Class ComponentDefinition
     Try
       Dim myStringReader As New System.IO.StringReader(xmlStr)
       cdfReader = New XmlTextReader(myStringReader)
+    Finally
+      If Not IsNothing(cdfReader) Then
+        cdfReader.Close()
+      End If
+    End Try
+
+    Try
+      Dim myStringReader As New System.IO.StringReader(xmlStr)
+      cdfReader = New XmlTextReader(myStringReader)
       readCdf(cdfReader, True)
     Finally
       cdfReader.Close()
